@@ -1,0 +1,95 @@
+' The four jobs of Screen_Recorder, driven through the main form that the application framework
+' creates, shown on the test display (Xvfb), with the form's own timer pumped by DoEvents.
+Public Class ScreenRecorderTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+    Private ReadOnly Form As ScreenRecorder
+
+    Public Sub New()
+        Directory.CreateDirectory(Folder)
+        Dim app As New My.MyApplication()
+        Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic
+        GetType(My.MyApplication).GetMethod("OnCreateMainForm", flags).Invoke(app, Nothing)
+        Form = DirectCast(GetType(My.MyApplication).GetProperty("MainForm", flags).GetValue(app), ScreenRecorder)
+        Form.Show()
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Form.STP.PerformClick()
+        My.MyProject.Forms.VideoScreenWindow.Dispose()
+        Form.Dispose()
+        Directory.Delete(Folder, True)
+    End Sub
+
+    ' Pumps messages, so that the timer ticks, until FileNUM reads the given number.
+    Private Sub PumpUntilFileNum(ByVal number As Integer)
+        Dim deadline = DateTime.Now.AddSeconds(10)
+        Do While Form.FileNUM.Text <> number.ToString()
+            Assert.True(DateTime.Now < deadline, "FileNUM stayed at " & Form.FileNUM.Text)
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        Loop
+    End Sub
+
+    <Fact>
+    Public Sub RecordSavesNumberedScreenshotsFromZeroAfterAnEarlierRun()
+        Form.FileDIR.Text = Folder
+        Form.FileType.Text = ".png"
+        Form.FileNUM.Text = "7"
+        Form.Rec.PerformClick()
+        Assert.True(Form.RECScreen.Enabled)
+        PumpUntilFileNum(2)
+        Form.STP.PerformClick()
+        Assert.False(Form.RECScreen.Enabled)
+
+        Dim screen = Windows.Forms.Screen.PrimaryScreen.Bounds
+        For Each name In {"0.png", "1.png"}
+            Using saved = Image.FromFile(Folder & name)
+                Assert.Equal(screen.Size, saved.Size)
+            End Using
+        Next
+        Assert.False(File.Exists(Folder & "7.png"))
+    End Sub
+
+    <Theory>
+    <InlineData("INT10", 10, "100 FPS")>
+    <InlineData("INT50", 50, "20 FPS")>
+    <InlineData("INT100", 100, "10 FPS")>
+    <InlineData("INT250", 250, "4 FPS")>
+    <InlineData("INT500", 500, "2 FPS")>
+    <InlineData("INT1000", 1000, "1 FPS")>
+    Public Sub IntervalButtonSetsTimerAndLabel(ByVal button As String, ByVal interval As Integer, ByVal label As String)
+        DirectCast(Form.Controls(button), Button).PerformClick()
+        Assert.Equal(interval, Form.RECScreen.Interval)
+        Assert.Equal(label, Form.Label1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub PlaybackLoadsNumberedImagesIntoThePreviewInOrder()
+        For number = 0 To 1
+            Using frame As New Bitmap(3 + number, 3)
+                frame.Save(Folder & number & ".png", Imaging.ImageFormat.Png)
+            End Using
+        Next
+        Form.FileDIR.Text = Folder
+        Form.FileType.Text = ".png"
+        Form.CheckBox1.Checked = True
+        Form.Rec.PerformClick()
+
+        Dim preview = My.MyProject.Forms.VideoScreenWindow.VideoScreen
+        PumpUntilFileNum(1)
+        Assert.Equal(3, preview.Image.Width)
+        PumpUntilFileNum(2)
+        Assert.Equal(4, preview.Image.Width)
+    End Sub
+
+    <Fact>
+    Public Sub VideoOnShowsThePreviewWindowAndVideoOffHidesIt()
+        Form.Button1.PerformClick()
+        Assert.True(My.MyProject.Forms.VideoScreenWindow.Visible)
+        Form.Button2.PerformClick()
+        Assert.False(My.MyProject.Forms.VideoScreenWindow.Visible)
+    End Sub
+End Class
