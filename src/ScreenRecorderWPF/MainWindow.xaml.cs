@@ -160,7 +160,7 @@ public partial class MainWindow : Window
         UpdateProUI();
         ApplyLanguage();
         PopulateMonitors();
-        SetOutFolder(Environment.GetFolderPath(Environment.SpecialFolder.Desktop));
+        if (_outFolderPath == "") SetOutFolder(Environment.GetFolderPath(Environment.SpecialFolder.Desktop));
         _ = CheckForUpdateAsync();
         _timer.Tick += Timer_Tick;
         InitTray();
@@ -279,6 +279,7 @@ public partial class MainWindow : Window
         Hide();
         await Task.Delay(300);
         var selector = new RegionSelectorWindow();
+        selector.tbHint.Text = T("region_hint");
         bool accepted = selector.ShowDialog() == true;
         Show();
         WindowState = WindowState.Normal;
