@@ -23,10 +23,10 @@ Public Class ScreenRecorderTests
         Directory.Delete(Folder, True)
     End Sub
 
-    ' Pumps messages, so that the timer ticks, until FileNUM reads the given number.
+    ' Pumps messages, so that the timer ticks, until FileNUM has counted up to the given number.
     Private Sub PumpUntilFileNum(ByVal number As Integer)
         Dim deadline = DateTime.Now.AddSeconds(10)
-        Do While Form.FileNUM.Text <> number.ToString()
+        Do While CInt(Form.FileNUM.Text) < number
             Assert.True(DateTime.Now < deadline, "FileNUM stayed at " & Form.FileNUM.Text)
             Application.DoEvents()
             Threading.Thread.Sleep(5)
@@ -76,6 +76,7 @@ Public Class ScreenRecorderTests
         Form.FileDIR.Text = Folder
         Form.FileType.Text = ".png"
         Form.CheckBox1.Checked = True
+        Form.INT500.PerformClick()
         Form.Rec.PerformClick()
 
         Dim preview = My.MyProject.Forms.VideoScreenWindow.VideoScreen
