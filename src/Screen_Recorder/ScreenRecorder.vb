@@ -14,6 +14,11 @@ Public Class ScreenRecorder
             DIRECTORY = FileDIR.Text
             FILE_PATH = FileNUM.Text
             EXTTYPE = FileType.Text
+            If Not File.Exists(DIRECTORY & FILE_PATH & EXTTYPE) Then
+                ' Past the last frame playback stops, as Stop does.
+                RECScreen.Enabled = False
+                Exit Sub
+            End If
             ' Late binding turns the text into a number, adds 1 and stores it back as text, so
             ' non-numeric text throws. The path is read before the increment, so the first frame
             ' uses the current value.
@@ -41,6 +46,8 @@ Public Class ScreenRecorder
             ' Parts are joined as-is, so FileDIR needs a trailing separator and FileType a leading
             ' dot, e.g. "C:\cap\" & "3" & ".png". The extension does not pick the encoder.
             Video_Recorder.Save(DIRECTORY & FILE_PATH & EXTTYPE)
+            SRCFor_Recorder.Dispose()
+            Video_Recorder.Dispose()
         End If
 
     End Sub

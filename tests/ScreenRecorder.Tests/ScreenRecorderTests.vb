@@ -53,6 +53,22 @@ Public Class ScreenRecorderTests
         Assert.False(File.Exists(Folder & "7.png"))
     End Sub
 
+    <Fact>
+    Public Sub RecordFreesEachScreenshotOnceSaved()
+        Form.FileDIR.Text = Folder
+        Form.FileType.Text = ".png"
+        Form.INT10.PerformClick()
+        Dim before = Diagnostics.Process.GetCurrentProcess().WorkingSet64
+        Form.Rec.PerformClick()
+        PumpUntilFileNum(20)
+        Form.STP.PerformClick()
+
+        ' Twenty kept 32-bit screenshots would hold twenty times this many bytes.
+        Dim screen = Windows.Forms.Screen.PrimaryScreen.Bounds
+        Dim grown = Diagnostics.Process.GetCurrentProcess().WorkingSet64 - before
+        Assert.True(grown < 8L * screen.Width * screen.Height * 4, "grew by " & grown)
+    End Sub
+
     <Theory>
     <InlineData("INT10", 10, "100 FPS")>
     <InlineData("INT50", 50, "20 FPS")>
@@ -83,6 +99,16 @@ Public Class ScreenRecorderTests
         PumpUntilFileNum(1)
         Assert.Equal(3, preview.Image.Width)
         PumpUntilFileNum(2)
+        Assert.Equal(4, preview.Image.Width)
+
+        ' There is no frame 2: playback stops there, leaving the last frame in the preview.
+        Dim deadline = DateTime.Now.AddSeconds(10)
+        Do While Form.RECScreen.Enabled AndAlso DateTime.Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        Loop
+        Assert.False(Form.RECScreen.Enabled)
+        Assert.Equal("2", Form.FileNUM.Text)
         Assert.Equal(4, preview.Image.Width)
     End Sub
 
