@@ -23,14 +23,19 @@ Public Class ScreenRecorderTests
         Directory.Delete(Folder, True)
     End Sub
 
-    ' Pumps messages, so that the timer ticks, until FileNUM has counted up to the given number.
-    Private Sub PumpUntilFileNum(ByVal number As Integer)
+    ' Pumps messages, so that the timer ticks, until the condition holds.
+    Private Sub PumpUntil(ByVal condition As Func(Of Boolean))
         Dim deadline = DateTime.Now.AddSeconds(10)
-        Do While CInt(Form.FileNUM.Text) < number
+        Do Until condition()
             Assert.True(DateTime.Now < deadline, "FileNUM stayed at " & Form.FileNUM.Text)
             Application.DoEvents()
             Threading.Thread.Sleep(5)
         Loop
+    End Sub
+
+    ' Pumps until FileNUM has counted up to the given number.
+    Private Sub PumpUntilFileNum(ByVal number As Integer)
+        PumpUntil(Function() CInt(Form.FileNUM.Text) >= number)
     End Sub
 
     <Fact>
@@ -102,12 +107,7 @@ Public Class ScreenRecorderTests
         Assert.Equal(4, preview.Image.Width)
 
         ' There is no frame 2: playback stops there, leaving the last frame in the preview.
-        Dim deadline = DateTime.Now.AddSeconds(10)
-        Do While Form.RECScreen.Enabled AndAlso DateTime.Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(5)
-        Loop
-        Assert.False(Form.RECScreen.Enabled)
+        PumpUntil(Function() Not Form.RECScreen.Enabled)
         Assert.Equal("2", Form.FileNUM.Text)
         Assert.Equal(4, preview.Image.Width)
     End Sub
