@@ -36,13 +36,13 @@ Partial Class ScreenRecorder
         Me.INT250 = New System.Windows.Forms.Button
         Me.INT500 = New System.Windows.Forms.Button
         Me.INT1000 = New System.Windows.Forms.Button
-        Me.Label1 = New System.Windows.Forms.Label
-        Me.Button1 = New System.Windows.Forms.Button
-        Me.Button2 = New System.Windows.Forms.Button
+        Me.FrameRate = New System.Windows.Forms.Label
+        Me.VideoON = New System.Windows.Forms.Button
+        Me.VideoOFF = New System.Windows.Forms.Button
         Me.RECScreen = New System.Windows.Forms.Timer(Me.components)
-        Me.CheckBox1 = New System.Windows.Forms.CheckBox
-        Me.GroupBox1 = New System.Windows.Forms.GroupBox
-        Me.GroupBox1.SuspendLayout()
+        Me.Playback = New System.Windows.Forms.CheckBox
+        Me.FrameRateGroup = New System.Windows.Forms.GroupBox
+        Me.FrameRateGroup.SuspendLayout()
         Me.SuspendLayout()
         '
         'Rec
@@ -141,67 +141,67 @@ Partial Class ScreenRecorder
         Me.INT1000.Text = "1000"
         Me.INT1000.UseVisualStyleBackColor = True
         '
-        'Label1
+        'FrameRate
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.ForeColor = System.Drawing.Color.Blue
-        Me.Label1.Location = New System.Drawing.Point(51, 26)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(39, 13)
-        Me.Label1.TabIndex = 11
-        Me.Label1.Text = "Label1"
+        Me.FrameRate.AutoSize = True
+        Me.FrameRate.ForeColor = System.Drawing.Color.Blue
+        Me.FrameRate.Location = New System.Drawing.Point(51, 26)
+        Me.FrameRate.Name = "FrameRate"
+        Me.FrameRate.Size = New System.Drawing.Size(39, 13)
+        Me.FrameRate.TabIndex = 11
+        Me.FrameRate.Text = "Label1"
         '
-        'Button1
+        'VideoON
         '
-        Me.Button1.Location = New System.Drawing.Point(139, 431)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(75, 23)
-        Me.Button1.TabIndex = 12
-        Me.Button1.Text = "Video ON"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.VideoON.Location = New System.Drawing.Point(139, 431)
+        Me.VideoON.Name = "VideoON"
+        Me.VideoON.Size = New System.Drawing.Size(75, 23)
+        Me.VideoON.TabIndex = 12
+        Me.VideoON.Text = "Video ON"
+        Me.VideoON.UseVisualStyleBackColor = True
         '
-        'Button2
+        'VideoOFF
         '
-        Me.Button2.Location = New System.Drawing.Point(140, 474)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(75, 23)
-        Me.Button2.TabIndex = 13
-        Me.Button2.Text = "Video OFF"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.VideoOFF.Location = New System.Drawing.Point(140, 474)
+        Me.VideoOFF.Name = "VideoOFF"
+        Me.VideoOFF.Size = New System.Drawing.Size(75, 23)
+        Me.VideoOFF.TabIndex = 13
+        Me.VideoOFF.Text = "Video OFF"
+        Me.VideoOFF.UseVisualStyleBackColor = True
         '
         'RECScreen
         '
         '
-        'CheckBox1
+        'Playback
         '
-        Me.CheckBox1.AutoSize = True
-        Me.CheckBox1.Location = New System.Drawing.Point(134, 31)
-        Me.CheckBox1.Name = "CheckBox1"
-        Me.CheckBox1.Size = New System.Drawing.Size(42, 17)
-        Me.CheckBox1.TabIndex = 14
-        Me.CheckBox1.Text = "I/O"
-        Me.CheckBox1.UseVisualStyleBackColor = True
+        Me.Playback.AutoSize = True
+        Me.Playback.Location = New System.Drawing.Point(134, 31)
+        Me.Playback.Name = "Playback"
+        Me.Playback.Size = New System.Drawing.Size(42, 17)
+        Me.Playback.TabIndex = 14
+        Me.Playback.Text = "I/O"
+        Me.Playback.UseVisualStyleBackColor = True
         '
-        'GroupBox1
+        'FrameRateGroup
         '
-        Me.GroupBox1.Controls.Add(Me.Label1)
-        Me.GroupBox1.ForeColor = System.Drawing.Color.Olive
-        Me.GroupBox1.Location = New System.Drawing.Point(103, 348)
-        Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(162, 61)
-        Me.GroupBox1.TabIndex = 15
-        Me.GroupBox1.TabStop = False
-        Me.GroupBox1.Text = "Current Frame Rate"
+        Me.FrameRateGroup.Controls.Add(Me.FrameRate)
+        Me.FrameRateGroup.ForeColor = System.Drawing.Color.Olive
+        Me.FrameRateGroup.Location = New System.Drawing.Point(103, 348)
+        Me.FrameRateGroup.Name = "FrameRateGroup"
+        Me.FrameRateGroup.Size = New System.Drawing.Size(162, 61)
+        Me.FrameRateGroup.TabIndex = 15
+        Me.FrameRateGroup.TabStop = False
+        Me.FrameRateGroup.Text = "Current Frame Rate"
         '
         'ScreenRecorder
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(359, 509)
-        Me.Controls.Add(Me.GroupBox1)
-        Me.Controls.Add(Me.CheckBox1)
-        Me.Controls.Add(Me.Button2)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.FrameRateGroup)
+        Me.Controls.Add(Me.Playback)
+        Me.Controls.Add(Me.VideoOFF)
+        Me.Controls.Add(Me.VideoON)
         Me.Controls.Add(Me.INT1000)
         Me.Controls.Add(Me.INT500)
         Me.Controls.Add(Me.INT250)
@@ -216,8 +216,8 @@ Partial Class ScreenRecorder
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Name = "ScreenRecorder"
         Me.Text = "ScreenRecorder"
-        Me.GroupBox1.ResumeLayout(False)
-        Me.GroupBox1.PerformLayout()
+        Me.FrameRateGroup.ResumeLayout(False)
+        Me.FrameRateGroup.PerformLayout()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -233,12 +233,12 @@ Partial Class ScreenRecorder
     Friend WithEvents INT250 As System.Windows.Forms.Button
     Friend WithEvents INT500 As System.Windows.Forms.Button
     Friend WithEvents INT1000 As System.Windows.Forms.Button
-    Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents Button1 As System.Windows.Forms.Button
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents FrameRate As System.Windows.Forms.Label
+    Friend WithEvents VideoON As System.Windows.Forms.Button
+    Friend WithEvents VideoOFF As System.Windows.Forms.Button
     Friend WithEvents RECScreen As System.Windows.Forms.Timer
-    Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
-    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Playback As System.Windows.Forms.CheckBox
+    Friend WithEvents FrameRateGroup As System.Windows.Forms.GroupBox
 
 End Class
 End Namespace

@@ -6,15 +6,15 @@ Public Class ScreenRecorder
     Private Sub RECScreen_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RECScreen.Tick
         ' Checked means playback. Frames load by the same directory, counter and extension scheme
         ' used for saving, at the timer rate.
-        If CheckBox1.Checked Then
+        If Playback.Checked Then
             Dim DIRECTORY As String
-            Dim FILE_PATH As String
+            Dim FILE_NUMBER As String
             Dim EXTTYPE As String
 
             DIRECTORY = FileDIR.Text
-            FILE_PATH = FileNUM.Text
+            FILE_NUMBER = FileNUM.Text
             EXTTYPE = FileType.Text
-            If Not File.Exists(DIRECTORY & FILE_PATH & EXTTYPE) Then
+            If Not File.Exists(DIRECTORY & FILE_NUMBER & EXTTYPE) Then
                 ' Past the last frame playback stops, as Stop does.
                 RECScreen.Enabled = False
                 Exit Sub
@@ -23,48 +23,48 @@ Public Class ScreenRecorder
             ' non-numeric text throws. The path is read before the increment, so the first frame
             ' uses the current value.
             FileNUM.Text += 1
-            VideoScreenWindow.VideoScreen.Load(DIRECTORY & FILE_PATH & EXTTYPE)
+            VideoScreenWindow.VideoScreen.Load(DIRECTORY & FILE_NUMBER & EXTTYPE)
 
         Else
-            Dim Video_Recorder As New Bitmap _
+            Dim Video_Frame As New Bitmap _
                 (My.Computer.Screen.Bounds.Width, _
                 My.Computer.Screen.Bounds.Height)
-            Dim SRCFor_Recorder As Graphics = Graphics.FromImage(Video_Recorder)
+            Dim Frame_Graphics As Graphics = Graphics.FromImage(Video_Frame)
             ' Only the primary screen is copied, from its top-left corner.
-            SRCFor_Recorder.CopyFromScreen(New Point(0, 0), _
+            Frame_Graphics.CopyFromScreen(New Point(0, 0), _
                 New Point(0, 0), New Size _
                 (My.Computer.Screen.Bounds.Width, _
                 My.Computer.Screen.Bounds.Height))
             Dim DIRECTORY As String
-            Dim FILE_PATH As String
+            Dim FILE_NUMBER As String
             Dim EXTTYPE As String
 
             DIRECTORY = FileDIR.Text
-            FILE_PATH = FileNUM.Text
+            FILE_NUMBER = FileNUM.Text
             EXTTYPE = FileType.Text
             FileNUM.Text += 1
             ' Parts are joined as-is, so FileDIR needs a trailing separator and FileType a leading
             ' dot, e.g. "C:\cap\" & "3" & ".png". The extension does not pick the encoder.
-            Video_Recorder.Save(DIRECTORY & FILE_PATH & EXTTYPE)
-            SRCFor_Recorder.Dispose()
-            Video_Recorder.Dispose()
+            Video_Frame.Save(DIRECTORY & FILE_NUMBER & EXTTYPE)
+            Frame_Graphics.Dispose()
+            Video_Frame.Dispose()
         End If
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-        Handles Button1.Click
+    Private Sub VideoON_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+        Handles VideoON.Click
         VideoScreenWindow.Show()
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-        Handles Button2.Click
+    Private Sub VideoOFF_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+        Handles VideoOFF.Click
         VideoScreenWindow.Hide()
     End Sub
 
     Private Sub INT10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles INT10.Click
-        Label1.Text = "100 FPS"
+        FrameRate.Text = "100 FPS"
         ' The label shows 1000 divided by the interval in milliseconds.
         RECScreen.Interval = "10"
 
@@ -72,35 +72,35 @@ Public Class ScreenRecorder
 
     Private Sub INT50_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles INT50.Click
-        Label1.Text = "20 FPS"
+        FrameRate.Text = "20 FPS"
         RECScreen.Interval = "50"
 
     End Sub
 
     Private Sub INT100_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles INT100.Click
-        Label1.Text = "10 FPS"
+        FrameRate.Text = "10 FPS"
         RECScreen.Interval = "100"
 
     End Sub
 
     Private Sub INT250_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles INT250.Click
-        Label1.Text = "4 FPS"
+        FrameRate.Text = "4 FPS"
         RECScreen.Interval = "250"
 
     End Sub
 
     Private Sub INT500_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles INT500.Click
-        Label1.Text = "2 FPS"
+        FrameRate.Text = "2 FPS"
         RECScreen.Interval = "500"
 
     End Sub
 
     Private Sub INT1000_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles INT1000.Click
-        Label1.Text = "1 FPS"
+        FrameRate.Text = "1 FPS"
         RECScreen.Interval = "1000"
 
     End Sub
@@ -120,13 +120,13 @@ Public Class ScreenRecorder
 
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+    Private Sub ScreenRecorder_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles MyBase.Load
 
     End Sub
 
-    Private Sub Label1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-        Handles Label1.Click
+    Private Sub FrameRate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+        Handles FrameRate.Click
 
     End Sub
 End Class

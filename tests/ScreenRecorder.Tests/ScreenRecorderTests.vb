@@ -84,7 +84,7 @@ Public Class ScreenRecorderTests
     Public Sub IntervalButtonSetsTimerAndLabel(ByVal button As String, ByVal interval As Integer, ByVal label As String)
         DirectCast(Form.Controls(button), Button).PerformClick()
         Assert.Equal(interval, Form.RECScreen.Interval)
-        Assert.Equal(label, Form.Label1.Text)
+        Assert.Equal(label, Form.FrameRate.Text)
     End Sub
 
     <Fact>
@@ -96,7 +96,7 @@ Public Class ScreenRecorderTests
         Next
         Form.FileDIR.Text = Folder
         Form.FileType.Text = ".png"
-        Form.CheckBox1.Checked = True
+        Form.Playback.Checked = True
         Form.INT500.PerformClick()
         Form.Rec.PerformClick()
 
@@ -114,9 +114,9 @@ Public Class ScreenRecorderTests
 
     <Fact>
     Public Sub VideoOnShowsThePreviewWindowAndVideoOffHidesIt()
-        Form.Button1.PerformClick()
+        Form.VideoON.PerformClick()
         Assert.True(My.MyProject.Forms.VideoScreenWindow.Visible)
-        Form.Button2.PerformClick()
+        Form.VideoOFF.PerformClick()
         Assert.False(My.MyProject.Forms.VideoScreenWindow.Visible)
     End Sub
 End Class
