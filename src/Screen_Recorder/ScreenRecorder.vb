@@ -66,42 +66,42 @@ Public Class ScreenRecorder
         Handles INT10.Click
         FrameRate.Text = "100 FPS"
         ' The label shows 1000 divided by the interval in milliseconds.
-        RECScreen.Interval = "10"
+        RECScreen.Interval = 10
 
     End Sub
 
     Private Sub INT50_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles INT50.Click
         FrameRate.Text = "20 FPS"
-        RECScreen.Interval = "50"
+        RECScreen.Interval = 50
 
     End Sub
 
     Private Sub INT100_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles INT100.Click
         FrameRate.Text = "10 FPS"
-        RECScreen.Interval = "100"
+        RECScreen.Interval = 100
 
     End Sub
 
     Private Sub INT250_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles INT250.Click
         FrameRate.Text = "4 FPS"
-        RECScreen.Interval = "250"
+        RECScreen.Interval = 250
 
     End Sub
 
     Private Sub INT500_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles INT500.Click
         FrameRate.Text = "2 FPS"
-        RECScreen.Interval = "500"
+        RECScreen.Interval = 500
 
     End Sub
 
     Private Sub INT1000_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles INT1000.Click
         FrameRate.Text = "1 FPS"
-        RECScreen.Interval = "1000"
+        RECScreen.Interval = 1000
 
     End Sub
 
