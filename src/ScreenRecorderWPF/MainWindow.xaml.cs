@@ -24,7 +24,6 @@ using Imaging = System.Drawing.Imaging;
 using Media = System.Windows.Media;
 using WinMsgBox = System.Windows.MessageBox;
 using WindowsInteropBitmap = System.Windows.Interop.Imaging;
-using WindowsInt32Rect = System.Windows.Int32Rect;
 using MediaImaging = System.Windows.Media.Imaging;
 using Application = System.Windows.Application;
 using Button = System.Windows.Controls.Button;
@@ -233,7 +232,7 @@ public partial class MainWindow : Window
             try
             {
                 imgWindowPreview.Source = WindowsInteropBitmap.CreateBitmapSourceFromHBitmap(
-                    hBitmap, IntPtr.Zero, System.Windows.Int32Rect.Empty,
+                    hBitmap, IntPtr.Zero, Int32Rect.Empty,
                     MediaImaging.BitmapSizeOptions.FromEmptyOptions());
                 borderWindowPreview.Visibility = Visibility.Visible;
             }
@@ -353,7 +352,7 @@ public partial class MainWindow : Window
         else if (File.Exists(inAppData)) _ffmpegExe = inAppData;
 
         if (!string.IsNullOrEmpty(_ffmpegExe))
-            FFMpegCore.GlobalFFOptions.Configure(new FFMpegCore.FFOptions
+            GlobalFFOptions.Configure(new FFOptions
             {
                 BinaryFolder = Path.GetDirectoryName(_ffmpegExe)!
             });
@@ -362,7 +361,7 @@ public partial class MainWindow : Window
     private void PopulateMonitors()
     {
         comboMonitor.Items.Clear();
-        foreach (var screen in System.Windows.Forms.Screen.AllScreens)
+        foreach (var screen in Screen.AllScreens)
         {
             string name = screen.DeviceName.Replace(@"\\.\", "");
             string primary = screen.Primary ? " [Primary]" : "";
@@ -467,7 +466,7 @@ public partial class MainWindow : Window
         }
         else
         {
-            var screens = System.Windows.Forms.Screen.AllScreens;
+            var screens = Screen.AllScreens;
             int idx = comboMonitor.SelectedIndex;
             if (idx >= 0 && idx < screens.Length)
             {
@@ -776,14 +775,14 @@ public partial class MainWindow : Window
     {
         try
         {
-            if (System.IO.File.Exists(LangPath))
+            if (File.Exists(LangPath))
             {
-                string saved = System.IO.File.ReadAllText(LangPath).Trim();
+                string saved = File.ReadAllText(LangPath).Trim();
                 if (Array.IndexOf(LangCodes, saved) >= 0) return saved;
             }
         }
         catch { }
-        string sys = System.Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName.ToLower();
+        string sys = CultureInfo.CurrentUICulture.TwoLetterISOLanguageName.ToLower();
         if (sys == "de") return "de";
         if (sys == "cs") return "cz";
         if (sys == "en") return "en";
@@ -794,9 +793,9 @@ public partial class MainWindow : Window
     {
         try
         {
-            var dir = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), AppDataDir);
-            System.IO.Directory.CreateDirectory(dir);
-            System.IO.File.WriteAllText(LangPath, _lang, Encoding.UTF8);
+            var dir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), AppDataDir);
+            Directory.CreateDirectory(dir);
+            File.WriteAllText(LangPath, _lang, Encoding.UTF8);
         }
         catch { }
     }
@@ -807,9 +806,9 @@ public partial class MainWindow : Window
     private void ApplyTheme()
     {
         var dict = new ResourceDictionary { Source = new Uri($"Themes/{(_isDark ? "Dark" : "Light")}Theme.xaml", UriKind.Relative) };
-        System.Windows.Application.Current.Resources.MergedDictionaries.Clear();
-        System.Windows.Application.Current.Resources.MergedDictionaries.Add(dict);
-        btnTheme.Content = (string)System.Windows.Application.Current.Resources["ThemeIcon"];
+        Application.Current.Resources.MergedDictionaries.Clear();
+        Application.Current.Resources.MergedDictionaries.Add(dict);
+        btnTheme.Content = Application.Current.Resources["ThemeIcon"];
         UpdateLangButtons();
     }
 
@@ -882,7 +881,7 @@ public partial class MainWindow : Window
             proc.WaitForExit(5000);
         }
         _tray?.Dispose();
-        Dispatcher.Invoke(() => System.Windows.Application.Current.Shutdown());
+        Dispatcher.Invoke(() => Application.Current.Shutdown());
     }
 
     // ── cleanup ───────────────────────────────────────────────────────────────
